@@ -5,29 +5,18 @@ Public Class StatusAndDisplayTests
 
     Private Shared ReadOnly Today As New DateTimeOffset(Date.Today)
 
-    ''' <summary>
-    ''' Each status reader gets the saved range; the unsaved EffectiveDt and EndDt it is also given
-    ''' lie a year off on the wrong side and must not count.
-    ''' </summary>
-    Private Shared ReadOnly SavedDateStatus As New Dictionary(Of String, Func(Of DateTimeOffset, DateTimeOffset, String)) From {
-        {"model", Function(eff, en) New cModelForProfile With {.EffectiveDtAsSaved = eff, .EndDtAsSaved = en,
-                                                             .EffectiveDt = eff.AddYears(1), .EndDt = en.AddYears(-1)}.Status},
-        {"rule", Function(eff, en) New cFoodRuleForProfile With {.EffectiveDtAsSaved = eff, .EndDtAsSaved = en,
-                                                               .EffectiveDt = eff.AddYears(1), .EndDt = en.AddYears(-1)}.Status},
-        {"mrx", Function(eff, en) New cMRxReadOnly With {.EffectiveDtAsSaved = eff, .EndDtAsSaved = en,
-                                                       .EffectiveDt = eff.AddYears(1), .EndDt = en.AddYears(-1)}.Status}}
-
-    <Fact>
-    Public Sub ModelIsActiveOnlyWithinItsSavedDates()
-        Dim model As New cModelForProfile With {.EffectiveDtAsSaved = Today.AddDays(-30), .EndDtAsSaved = Today.AddDays(30)}
-        Assert.Equal("A", model.Status)
-        model.EndDtAsSaved = Today.AddDays(-1)
-        Assert.Equal("D", model.Status)
-    End Sub
-
     <Fact>
     Public Sub SavedDateStatusIsInclusiveAtBothEndsAndIgnoresUnsavedEdits()
-        For Each entry In SavedDateStatus
+        ' Each reader gets the saved range; the unsaved EffectiveDt and EndDt it is also given lie a
+        ' year off on the wrong side and must not count.
+        Dim readers As New Dictionary(Of String, Func(Of DateTimeOffset, DateTimeOffset, String)) From {
+            {"model", Function(eff, en) New cModelForProfile With {.EffectiveDtAsSaved = eff, .EndDtAsSaved = en,
+                                                                 .EffectiveDt = eff.AddYears(1), .EndDt = en.AddYears(-1)}.Status},
+            {"rule", Function(eff, en) New cFoodRuleForProfile With {.EffectiveDtAsSaved = eff, .EndDtAsSaved = en,
+                                                                   .EffectiveDt = eff.AddYears(1), .EndDt = en.AddYears(-1)}.Status},
+            {"mrx", Function(eff, en) New cMRxReadOnly With {.EffectiveDtAsSaved = eff, .EndDtAsSaved = en,
+                                                           .EffectiveDt = eff.AddYears(1), .EndDt = en.AddYears(-1)}.Status}}
+        For Each entry In readers
             Dim status = entry.Value
             Assert.True("A" = status(Today, Today), entry.Key)
             Assert.True("D" = status(Today.AddDays(1), Today.AddDays(5)), entry.Key)
@@ -78,7 +67,8 @@ Public Class StatusAndDisplayTests
     <Fact>
     Public Sub DatesToUseKeepTheSavedValueWhenTheClockTimeMatches()
         Dim saved As New DateTimeOffset(Date.SpecifyKind(Date.Today.AddHours(10), DateTimeKind.Unspecified), TimeSpan.FromHours(5))
-        Dim sameClock As New DateTimeOffset(saved.LocalDateTime)
+        ' The saved value's local clock time, under another offset.
+        Dim sameClock As New DateTimeOffset(Date.SpecifyKind(saved.LocalDateTime, DateTimeKind.Unspecified), TimeSpan.FromHours(-3))
         Dim category As New cFoodCategoryReadOnly With {.EffectiveDt = sameClock, .EffectiveDtAsSaved = saved,
                                                         .EndDt = sameClock, .EndDtAsSaved = saved}
         Assert.Equal(TimeSpan.FromHours(5), category.EffectiveDtToUse.Offset)
