@@ -1,5 +1,3 @@
-Imports TALMEBEX.FoodRuleController.Interface.BusinessEntities
-
 ''' <summary>
 ''' Builds a prescription model, prints its full issuance dataset, then asks a profile holding the
 ''' model whether it needs a save.

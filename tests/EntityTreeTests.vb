@@ -1,6 +1,3 @@
-Imports System.Reflection
-Imports TALMEBEX.Infrastructure.Interface.BusinessEntities
-
 ''' <summary>
 ''' Jobs 2 to 4: CheckIfSaveNeeded, RemoveUnchanged and CloneMe down the entity trees.
 ''' </summary>
