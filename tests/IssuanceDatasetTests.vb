@@ -131,6 +131,15 @@ Public Class IssuanceDatasetTests
         plain.cFoodInModelList.Add(New cFoodInModel With {.MedicalFoodIn = Nothing})
         plain.cFoodInModelList.Add(New cFoodInModel With {.MedicalFoodIn = False})
         Assert.False(plain.FormulaInModel)
+        Assert.False(plain.DirectCandidateInModel)
+
+        ' Foods added after the flags were read still get their own columns in the next build.
+        Dim direct = Food(1, "Direct", 3) : direct.DirectShipCandidateIn = True
+        Dim formula = Food(1, "Formula", 5) : formula.FormulaIn = True : formula.AutoSplitAcrossFIIn = True
+        plain.FullChecksNr = 1 : plain.FullFormulaChecksNr = 1
+        plain.cFoodInModelList.AddRange({direct, formula})
+        plain.CreateFullDataset(False, False)
+        Assert.Equal({"F1|F2", "Direct:3|=3", "Formula:|5=5"}, Layout(plain.FullRxDataset))
     End Sub
 
     <Fact>

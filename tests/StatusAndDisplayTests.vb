@@ -52,6 +52,7 @@ Public Class StatusAndDisplayTests
                                                   .EffectiveDt = Today.AddDays(20), .EffectiveDtDate = Date.Today.AddDays(20)}
         Assert.Equal("A", product.StatusUponEffectiveDate(Date.Today))
         Assert.Equal("A", product.StatusUponEffectiveDate(Date.Today.AddDays(10)))
+        Assert.Equal("A", product.StatusUponEffectiveDate(Date.Today.AddDays(10).AddHours(15)))
         Assert.Equal("D", product.StatusUponEffectiveDate(Date.Today.AddDays(11)))
     End Sub
 
@@ -84,7 +85,8 @@ Public Class StatusAndDisplayTests
     <Fact>
     Public Sub ContainerUnderAProductTakesItsValuesAndTheProductsCategory()
         Dim container As New cProdContainerReadOnly With {.ID = Guid.NewGuid(), .FIDc = "Milk 1 gal", .Prorate1Pct = 33,
-                                                          .EndDt = Today.AddDays(5), .EndDtDate = Date.Today.AddDays(5)}
+                                                          .EndDt = Today.AddDays(5), .EndDtDate = Date.Today.AddDays(5),
+                                                          .AllowWithInfantIn = True}
         container.cDetailProductReadOnlyList.Add(New cDetailProductReadOnly)
         Dim product As New cProductReadOnly With {.FC_ID = Guid.NewGuid(), .SubCategoryNr = 7, .Name = "Milk"}
 
@@ -94,6 +96,7 @@ Public Class StatusAndDisplayTests
         Assert.Equal("Milk 1 gal", combined.FIDc)
         Assert.Equal(33D, combined.Prorate1Pct)
         Assert.Equal(container.EndDt, combined.EndDt)
+        Assert.True(combined.AllowWithInfantIn)
         Assert.Same(container.cDetailProductReadOnlyList, combined.cDetailProductReadOnlyList)
         Assert.Equal(product.FC_ID, combined.FoodCategoryID)
         Assert.Equal("007 Milk", combined.SubcategoryNumberAndName)

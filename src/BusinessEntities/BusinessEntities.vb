@@ -79,8 +79,8 @@ Namespace BusinessEntities
         '''  </summary>
         Public ReadOnly Property FormulaInModel As Boolean
             Get
-                ' Computed once and cached. Later adds, removals or changes in cFoodInModelList do
-                ' not reset it, even if the list itself is replaced.
+                ' Computed on first read and cached. Each dataset build clears the cache, so the
+                ' build works from the current cFoodInModelList.
                 If _formulaInModel.HasValue = False Then
                     ' Initialize the value.
                     _formulaInModel = False
@@ -113,7 +113,7 @@ Namespace BusinessEntities
         '''  </summary>
         Public ReadOnly Property DirectCandidateInModel() As Boolean
             Get
-                ' Cached on first read like FormulaInModel, so later list changes are not seen.
+                ' Cached on first read and cleared by each dataset build, like FormulaInModel.
                 If _DirectCandidateInModel.HasValue = False Then
                     ' Initialize the value.
                     _DirectCandidateInModel = False
@@ -206,6 +206,10 @@ Namespace BusinessEntities
                     End If
 
             End Select
+
+            ' Foods may have been added or removed since the flags were last read.
+            _formulaInModel = Nothing
+            _DirectCandidateInModel = Nothing
 
             ' Direct-ship and voucher columns exist only outside EBT. In EBT, such items go
             ' through the food-column path instead.

@@ -20,8 +20,8 @@ Public Class cProdContainerReadOnly
 
     ''' <summary>
     ''' Copies every container value and the three active child lists, then takes the category ID
-    ''' and subcategory text from product. Deleted lists stay empty, and AllowWithInfantIn and the
-    ''' two Contains flags keep their defaults.
+    ''' and subcategory text from product. Deleted lists stay empty, and the two Contains flags keep
+    ''' their defaults.
     ''' </summary>
     Sub New(ByVal container As cProdContainerReadOnly, ByVal product As cProductReadOnly)
         MyBase.New()
@@ -48,6 +48,7 @@ Public Class cProdContainerReadOnly
             _EndDt = ._EndDt
             _EndDtAsSaved = .EndDtAsSaved
             _EndDtDate = .EndDtDate
+            _AllowWithInfantIn = .AllowWithInfantIn
             _cDetailProductReadOnlyList = .cDetailProductReadOnlyList
             _cFIRebateRateROList = .cFIRebateRateROList
             _cMPContainerReadOnlyList = .cMPContainerReadOnlyList

@@ -86,12 +86,12 @@ Public Class cProductReadOnly
     ''' <summary>
     ''' Compares only the end date, taken from EndDt's own date part rather than from EndDtDate. A
     ''' start date after effectiveDate does not turn the result into "D". An end falling on
-    ''' effectiveDate itself still gives "A".
+    ''' effectiveDate's day still gives "A", whatever its time of day.
     ''' </summary>
     Public Function StatusUponEffectiveDate(ByVal effectiveDate As Date) As String
         Dim sResult As String = "A"
 
-        If Me._EndDt.Date < effectiveDate Then
+        If Me._EndDt.Date < effectiveDate.Date Then
             sResult = "D"
         End If
         Return sResult
