@@ -1,5 +1,5 @@
 ''' <summary>
-''' Jobs 2 to 4: CheckIfSaveNeeded, RemoveUnchanged and CloneMe down the entity trees.
+''' CheckIfSaveNeeded, RemoveUnchanged and CloneMe down the entity trees.
 ''' </summary>
 Public Class EntityTreeTests
 

@@ -1,5 +1,5 @@
 ''' <summary>
-''' Job 1: the FoodItems table of the full, two-thirds and one-third issuance datasets.
+''' The FoodItems table of the full, two-thirds and one-third issuance datasets.
 ''' </summary>
 Public Class IssuanceDatasetTests
 

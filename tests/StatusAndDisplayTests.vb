@@ -1,5 +1,5 @@
 ''' <summary>
-''' Jobs 5 to 8: status from dates, display texts, dates to save and a container under its product.
+''' Status from dates, display texts, dates to save and a container under its product.
 ''' </summary>
 Public Class StatusAndDisplayTests
 
