@@ -276,8 +276,7 @@ Namespace BusinessEntities
 
             For I = 1 To UPCCVVColIdx + directcolidx + formulacolidx + colidx
 
-                Dim _colName As String = "F" + I.ToString()
-                fsaTbl.Columns.Add(_colName, GetType(Decimal))
+                fsaTbl.Columns.Add("F" + I.ToString(), GetType(Decimal))
 
             Next
 
@@ -297,10 +296,10 @@ Namespace BusinessEntities
             End If
 
 
-            For Each model As cFoodInModel In sortedList
+            For Each item As cFoodInModel In sortedList
 
                 ' A null StartFINr means the item starts in the first column of its block.
-                Dim rowStartIdx As Byte? = model.StartFINr
+                Dim rowStartIdx As Byte? = item.StartFINr
 
                 If rowStartIdx Is Nothing Then
 
@@ -315,15 +314,15 @@ Namespace BusinessEntities
 
                     Case 1
 
-                        qty = model.FullItemQt
+                        qty = item.FullItemQt
 
                     Case 2
 
-                        qty = model.Partial2ItemQt
+                        qty = item.Partial2ItemQt
 
                     Case 3
 
-                        qty = model.Partial1ItemQt
+                        qty = item.Partial1ItemQt
 
                 End Select
 
@@ -334,9 +333,9 @@ Namespace BusinessEntities
                 ' skipped by AddFoodRow don't use up a number.
                 Dim ContainerDuplicationNr = Convert.ToInt64(fsaTbl.Rows.Count)
 
-                If AddFoodRow(dr, model, qty, ContainerDuplicationNr) = True Then
+                If AddFoodRow(dr, item, qty, ContainerDuplicationNr) = True Then
 
-                    If Not ebt AndAlso model.DirectShipCandidateIn Then
+                    If Not ebt AndAlso item.DirectShipCandidateIn Then
 
                         ' Direct-ship candidates always go to the single direct column, whatever
                         ' their formula or voucher flags.
@@ -345,8 +344,8 @@ Namespace BusinessEntities
                     Else
 
                         If Not ebt AndAlso
-                           model.CashValueVoucherIn IsNot Nothing AndAlso
-                           model.CashValueVoucherIn.Value Then
+                           item.CashValueVoucherIn IsNot Nothing AndAlso
+                           item.CashValueVoucherIn.Value Then
                             ' One item could be repeated multiple times in the table
                             ' The part below handles that and creates the corresponding number of rows
                             Dim currColumnNrLocal As Byte = cvvcount + 1
@@ -356,16 +355,14 @@ Namespace BusinessEntities
                             ' sorted order: FullItemQt 2 and then 3 gives F1-F2 and F3-F5.
                             qty = 1
 
-                            Dim itms As Short = Convert.ToInt16(model.FullItemQt)
+                            Dim itms As Short = Convert.ToInt16(item.FullItemQt)
 
-                            cvvcount += CShort(itms)
+                            cvvcount += itms
 
                             While itms > 0
 
-                                Dim colName = "F" + currColumnNrLocal.ToString()
-
                                 ' Assign the value
-                                dr(colName) = qty
+                                dr("F" + currColumnNrLocal.ToString()) = qty
 
                                 currColumnNrLocal += 1
                                 itms -= 1S
@@ -385,7 +382,7 @@ Namespace BusinessEntities
                                 ' The range runs from start inclusive to end exclusive. With 3
                                 ' checks, StartFINr 1 and no voucher or direct columns it covers
                                 ' F1-F3; StartFINr 2 covers F2-F3.
-                                If model.AutoSplitAcrossFIIn = True Then
+                                If item.AutoSplitAcrossFIIn = True Then
 
                                     Dim howManyFoodColumns As Byte = (monthEndsWithFoodIndex - monthStartsWithFoodIndex)
                                     ' This takes care of the case when not setting the startFINumber. We then start from start from the first column (startFoodIndex - 1 the addition in the begining of this comment))
@@ -395,8 +392,7 @@ Namespace BusinessEntities
                                     End If
 
                                     If howManyFoodColumns = 1 AndAlso ebt Then
-                                        Dim colName = "F" + (monthStartsWithFoodIndex).ToString()
-                                        dr(colName) = qty
+                                        dr("F" + monthStartsWithFoodIndex.ToString()) = qty
 
                                     Else
                                         ' The whole quantity is split evenly, and the remainder
@@ -420,9 +416,7 @@ Namespace BusinessEntities
 
                                             If tempQtPerColumn > 0 Then
 
-                                                Dim colName = "F" + I.ToString()
-
-                                                dr(colName) = tempQtPerColumn
+                                                dr("F" + I.ToString()) = tempQtPerColumn
 
                                             End If
                                         Next
@@ -433,8 +427,7 @@ Namespace BusinessEntities
 
                                     ' Without auto-split, the whole quantity goes into the item's
                                     ' start column.
-                                    Dim colName = "F" + monthStartsWithFoodIndex.ToString()
-                                    dr(colName) = qty
+                                    dr("F" + monthStartsWithFoodIndex.ToString()) = qty
 
                                 End If
 
@@ -442,13 +435,13 @@ Namespace BusinessEntities
 
                                 ' Formula and medical-food items always start at the first formula
                                 ' column; StartFINr is ignored for them.
-                                If model.FormulaIn OrElse
-                                    (model.MedicalFoodIn IsNot Nothing AndAlso
-                                    model.MedicalFoodIn.Value) Then
+                                If item.FormulaIn OrElse
+                                    (item.MedicalFoodIn IsNot Nothing AndAlso
+                                    item.MedicalFoodIn.Value) Then
                                     Dim monthStartsWithFoodIndex = UPCCVVColIdx + directcolidx + 1
                                     Dim monthEndsWithFoodIndex = UPCCVVColIdx + directcolidx + formulacolidx + 1
 
-                                    If model.AutoSplitAcrossFIIn = True Then
+                                    If item.AutoSplitAcrossFIIn = True Then
 
                                         Dim howManyFoodColumns As Byte = (monthEndsWithFoodIndex - monthStartsWithFoodIndex)
                                         If howManyFoodColumns = 0 Then
@@ -472,9 +465,7 @@ Namespace BusinessEntities
 
                                             If tempQtPerColumn > 0 Then
 
-                                                Dim colName = "F" + I.ToString()
-
-                                                dr(colName) = tempQtPerColumn
+                                                dr("F" + I.ToString()) = tempQtPerColumn
 
                                             End If
 
@@ -482,8 +473,7 @@ Namespace BusinessEntities
 
                                     Else
 
-                                        Dim colName = "F" + monthStartsWithFoodIndex.ToString()
-                                        dr(colName) = qty
+                                        dr("F" + monthStartsWithFoodIndex.ToString()) = qty
 
                                     End If
                                 Else
@@ -496,7 +486,7 @@ Namespace BusinessEntities
                                     ' columns, offset by StartFINr.
                                     Dim monthEndsWithFoodIndex = UPCCVVColIdx + directcolidx + formulacolidx + colidx + 1
 
-                                    If model.AutoSplitAcrossFIIn = True Then
+                                    If item.AutoSplitAcrossFIIn = True Then
 
                                         Dim howManyFoodColumns As Byte = (monthEndsWithFoodIndex - monthStartsWithFoodIndex)
                                         If howManyFoodColumns = 0 Then
@@ -519,17 +509,14 @@ Namespace BusinessEntities
 
                                             If tempQtPerColumn > 0 Then
 
-                                                Dim colName = "F" + I.ToString()
-
-                                                dr(colName) = tempQtPerColumn
+                                                dr("F" + I.ToString()) = tempQtPerColumn
 
                                             End If
                                         Next
 
                                     Else
 
-                                        Dim colName = "F" + monthStartsWithFoodIndex.ToString()
-                                        dr(colName) = qty
+                                        dr("F" + monthStartsWithFoodIndex.ToString()) = qty
 
                                     End If
 
