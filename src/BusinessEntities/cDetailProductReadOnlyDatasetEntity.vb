@@ -29,17 +29,13 @@ Public Class cDetailProductReadOnlyDatasetEntity
 
         Dim saveNeeded As Boolean = False
 
-        If Not saveNeeded Then
-
-            ' Stops at the first item that needs a save; later items are not checked.
-            For Each item As cDetailProductReadOnly In Me._cDetailProductReadOnlyList
-                saveNeeded = item.CheckIfSaveNeeded
-                If saveNeeded Then
-                    Exit For
-                End If
-            Next
-
-        End If
+        ' Stops at the first item that needs a save; later items are not checked.
+        For Each item As cDetailProductReadOnly In Me._cDetailProductReadOnlyList
+            saveNeeded = item.CheckIfSaveNeeded
+            If saveNeeded Then
+                Exit For
+            End If
+        Next
 
         ' A pending deletion forces a save even if no listed item changed.
         saveNeeded = saveNeeded OrElse Me._cDetailProductReadOnlyDeletedList.Count > 0
