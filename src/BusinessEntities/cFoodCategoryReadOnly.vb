@@ -68,15 +68,13 @@ Namespace BusinessEntities
     ''' </summary>
     Public Overridable ReadOnly Property Status() As String
         Get
-            Dim _status As String = "A"
+            Dim sResult As String = "A"
             If (Me._EndDtDate < Today.Date OrElse Me._EffectiveDtDate > Today.Date) Then
-                _status = "D"
+                sResult = "D"
             End If
-            Return _status
+            Return sResult
         End Get
     End Property
-#Region " DB Properties "
-
 #Region " DB Properties "
 
         Public Overridable Property EffectiveDt As DateTimeOffset
@@ -117,8 +115,6 @@ Namespace BusinessEntities
 
         End Get
     End Property
-
-#End Region
 
 #End Region
 

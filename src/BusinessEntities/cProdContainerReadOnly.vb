@@ -45,7 +45,7 @@ Public Class cProdContainerReadOnly
             _EffectiveDt = .EffectiveDt
             _EffectiveDtAsSaved = .EffectiveDtAsSaved
             _EffectiveDtDate = .EffectiveDtDate
-            _EndDt = ._EndDt
+            _EndDt = .EndDt
             _EndDtAsSaved = .EndDtAsSaved
             _EndDtDate = .EndDtDate
             _AllowWithInfantIn = .AllowWithInfantIn
